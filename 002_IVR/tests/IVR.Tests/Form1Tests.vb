@@ -1,27 +1,31 @@
+Imports System.Net
+Imports System.Net.Sockets
+
 Public Class Form1Tests
+    Implements IDisposable
 
-    Private port As Integer = FreePort()
+    Private ReadOnly port As Integer = FreePort()
+    Private ReadOnly form As Form
 
-    Private Function Start() As Form
+    Public Sub New()
         WriteConfig("voice=Anna", "voice=David", "line=Voice Modem;" & port, "line=Office Phone;" & FreePort() & ";novoice")
-        Return ShowMainForm(New Global.IVR.My.MyApplication(), "002_IVR")
-    End Function
+        form = ShowMainForm(New Global.IVR.My.MyApplication(), "002_IVR")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Close()
+    End Sub
 
     <Fact>
     Public Sub StartListsTheConfiguredLinesAndVoices()
-        Dim form As Form = Start()
-        Try
-            Assert.Equal("Voice Modem", Find(Of TextBox)(form, "textBoxLine1").Text)
-            Assert.Equal("Office Phone", Find(Of TextBox)(form, "textBoxLine2").Text)
-            Assert.Equal("", Find(Of TextBox)(form, "textBoxLine3").Text)
-            Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice")))
-        Finally
-            form.Close()
-        End Try
+        Assert.Equal("Voice Modem", Find(Of TextBox)(form, "textBoxLine1").Text)
+        Assert.Equal("Office Phone", Find(Of TextBox)(form, "textBoxLine2").Text)
+        Assert.Equal("", Find(Of TextBox)(form, "textBoxLine3").Text)
+        Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice")))
     End Sub
 
     ''' <summary>Opens line 1 and calls it; the far end has been answered and asked for the PIN.</summary>
-    Private Function Answered(ByVal form As Form) As FarEnd
+    Private Function Answered() As FarEnd
         Find(Of Button)(form, "buttonLine1Open").PerformClick()
         Assert.True(Find(Of Button)(form, "buttonLine1Close").Enabled)
         Dim far As FarEnd = FarEnd.Calling(port, "5551234")
@@ -35,65 +39,49 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub TheMenuAnswersThePinAndEachKey()
-        Dim form As Form = Start()
-        Try
-            Find(Of ComboBox)(form, "comboBoxVoice").SelectedIndex = 1
-            Using far As FarEnd = Answered(form)
-                far.Send("1234")
-                WaitForLog(form, "Entered pin: 1234")
-                far.ReadUntil("PLAY menu3.wav")
-                far.Send("1")
-                Assert.Equal("SPEAK David: You have selected David voice.", far.ReadUntil("SPEAK"))
-                far.ReadUntil("PLAY menu3.wav")
-                far.Send("2")
-                Assert.Equal("SPEAK David: Digits 1 2 3 4", far.ReadUntil("SPEAK"))
-                Assert.Equal("DTMF 1234", far.ReadLine())
-                far.ReadUntil("PLAY menu3.wav")
-                far.Send("*")
-                Assert.Equal("PLAY goodbye.wav 0.2", far.ReadUntil("PLAY goodbye"))
-                Assert.Equal("HANGUP", far.ReadLine())
-                Assert.Null(far.ReadLine())
-            End Using
-            Find(Of Button)(form, "buttonLine1Close").PerformClick()
-            Assert.True(Find(Of Button)(form, "buttonLine1Open").Enabled)
-            Assert.Throws(Of Net.Sockets.SocketException)(Function() FarEnd.Calling(port, "5551234"))
-        Finally
-            form.Close()
-        End Try
+        Find(Of ComboBox)(form, "comboBoxVoice").SelectedIndex = 1
+        Using far As FarEnd = Answered()
+            far.Send("1234")
+            WaitForLog(form, "Entered pin: 1234")
+            far.ReadUntil("PLAY menu3.wav")
+            far.Send("1")
+            Assert.Equal("SPEAK David: You have selected David voice.", far.ReadUntil("SPEAK"))
+            far.ReadUntil("PLAY menu3.wav")
+            far.Send("2")
+            Assert.Equal("SPEAK David: Digits 1 2 3 4", far.ReadUntil("SPEAK"))
+            Assert.Equal("DTMF 1234", far.ReadLine())
+            far.ReadUntil("PLAY menu3.wav")
+            far.Send("*")
+            Assert.Equal("PLAY goodbye.wav 0.2", far.ReadUntil("PLAY goodbye"))
+            Assert.Equal("HANGUP", far.ReadLine())
+            Assert.Null(far.ReadLine())
+        End Using
+        Find(Of Button)(form, "buttonLine1Close").PerformClick()
+        Assert.True(Find(Of Button)(form, "buttonLine1Open").Enabled)
+        Assert.Throws(Of SocketException)(Function() FarEnd.Calling(port, "5551234"))
     End Sub
 
     <Fact>
     Public Sub AShortPinIsRefused()
-        Dim form As Form = Start()
-        Try
-            Using far As FarEnd = Answered(form)
-                far.Send("12")
-                Assert.Equal("PLAY nopin.wav 0.2", far.ReadLine())
-                Assert.Equal("HANGUP", far.ReadLine())
-            End Using
-        Finally
-            form.Close()
-        End Try
+        Using far As FarEnd = Answered()
+            far.Send("12")
+            Assert.Equal("PLAY nopin.wav 0.2", far.ReadLine())
+            Assert.Equal("HANGUP", far.ReadLine())
+        End Using
     End Sub
 
     <Fact>
     Public Sub AHangUpDuringTheMenuIsLogged()
-        Dim form As Form = Start()
-        Try
-            Using far As FarEnd = Answered(form)
-                far.Send("1234")
-                far.ReadUntil("PLAY menu3.wav")
-            End Using
-            WaitForLog(form, "The caller hung up.")
-        Finally
-            form.Close()
-        End Try
+        Using far As FarEnd = Answered()
+            far.Send("1234")
+            far.ReadUntil("PLAY menu3.wav")
+        End Using
+        WaitForLog(form, "The caller hung up.")
     End Sub
 
     <Fact>
     Public Sub OpeningALineWhosePortIsTakenLogsTheError()
-        Dim form As Form = Start()
-        Dim holder As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, port)
+        Dim holder As New TcpListener(IPAddress.Loopback, port)
         holder.Start()
         Try
             Find(Of Button)(form, "buttonLine1Open").PerformClick()
@@ -101,7 +89,6 @@ Public Class Form1Tests
             Assert.True(Find(Of Button)(form, "buttonLine1Open").Enabled)
         Finally
             holder.Stop()
-            form.Close()
         End Try
     End Sub
 End Class
