@@ -218,11 +218,7 @@ namespace Traysoft.AddTapi
         {
             lock (sync)
             {
-                if (ended)
-                {
-                    if (keep) return;
-                    throw Disconnected();
-                }
+                if (ended) throw Disconnected();
                 keepOnHangup = keep;
                 DateTime now = DateTime.UtcNow;
                 playEnd = (playEnd > now ? playEnd : now).AddSeconds(seconds);
