@@ -4,6 +4,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.IO;
+using System.Net;
 using System.Threading;
 
 namespace Traysoft.AddTapi
@@ -17,7 +18,7 @@ namespace Traysoft.AddTapi
         static Timer timer;
         static string configText;
         static bool initialized;
-        internal static string Exchange;
+        internal static DnsEndPoint Exchange;
 
         static TapiApp() { UseSynchronizationContext = true; }
 
@@ -90,7 +91,7 @@ namespace Traysoft.AddTapi
             {
                 if (!initialized || text == configText) return;
                 configText = text;
-                string exchange = null;
+                DnsEndPoint exchange = null;
                 var newVoices = new List<TapiVoice>();
                 var newLines = new List<TapiLine>();
                 foreach (string raw in text.Split('\n'))
@@ -101,10 +102,9 @@ namespace Traysoft.AddTapi
                     string key = eq < 0 ? "" : entry.Substring(0, eq).Trim();
                     string value = eq < 0 ? "" : entry.Substring(eq + 1).Trim();
                     string[] parts = value.Split(';');
-                    int port;
-                    if (key == "exchange" && value.LastIndexOf(':') > 0
-                        && int.TryParse(value.Substring(value.LastIndexOf(':') + 1), out port))
-                        exchange = value;
+                    int port, colon = value.LastIndexOf(':');
+                    if (key == "exchange" && colon > 0 && int.TryParse(value.Substring(colon + 1), out port))
+                        exchange = new DnsEndPoint(value.Substring(0, colon), port);
                     else if (key == "voice" && value.Length > 0)
                         newVoices.Add(new TapiVoice(value));
                     else if (key == "line" && parts.Length <= 3 && parts[0].Trim().Length > 0

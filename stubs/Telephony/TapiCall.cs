@@ -5,6 +5,7 @@ using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
+using System.Net;
 using System.Net.Sockets;
 using System.Runtime.InteropServices;
 using System.Text;
@@ -43,13 +44,12 @@ namespace Traysoft.AddTapi
         /// <summary>Outgoing: asks the exchange for the number and waits for its first line.</summary>
         internal void Dial()
         {
-            string exchange = TapiApp.Exchange;
+            DnsEndPoint exchange = TapiApp.Exchange;
             var c = new TcpClient();
             try
             {
                 if (exchange == null) throw new SocketException();
-                int colon = exchange.LastIndexOf(':');
-                c.Connect(exchange.Substring(0, colon), int.Parse(exchange.Substring(colon + 1)));
+                c.Connect(exchange.Host, exchange.Port);
             }
             catch (SocketException)
             {

@@ -23,7 +23,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub StartListsTheConfiguredLines()
-        Assert.Equal({"Voice Modem", "Office Phone"}, Items(Find(Of ComboBox)(form, "comboBoxLine")))
+        Assert.Equal({"Voice Modem", "Office Phone"}, Items(Find(Of ComboBox)(form, "comboBoxLine").Items))
     End Sub
 
     Private Sub ClickDial()
@@ -61,10 +61,10 @@ Public Class Form1Tests
     Public Sub LinesAddedToAndRemovedFromTheFileFollowInTheList()
         Dim lines As ComboBox = Find(Of ComboBox)(form, "comboBoxLine")
         File.AppendAllText(config, "line=Fax Modem;" & FreePort() & vbLf)
-        WaitFor(Function() Items(lines).Contains("Fax Modem"), "the added line in the list")
+        WaitFor(Function() Items(lines.Items).Contains("Fax Modem"), "the added line in the list")
         ClickDial()
         File.WriteAllLines(config, File.ReadAllLines(config).Where(Function(l) Not l.StartsWith("line=Office Phone")))
         WaitForLog(form, "LineClosed event, line 'Office Phone' was forcibly closed by Windows.")
-        WaitFor(Function() Items(lines).SequenceEqual({"Voice Modem", "Fax Modem"}), "the removed line to leave the list")
+        WaitFor(Function() Items(lines.Items).SequenceEqual({"Voice Modem", "Fax Modem"}), "the removed line to leave the list")
     End Sub
 End Class

@@ -45,9 +45,8 @@ Friend Module Harness
         Return CType(form.Controls.Find(name, True)(0), T)
     End Function
 
-    Friend Function Items(ByVal list As ListControl) As String()
-        If TypeOf list Is ComboBox Then Return CType(list, ComboBox).Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
-        Return CType(list, ListBox).Items.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
+    Friend Function Items(ByVal list As IEnumerable) As String()
+        Return list.Cast(Of Object)().Select(Function(o) o.ToString()).ToArray()
     End Function
 
     ''' <summary>Pumps the form's messages until the condition holds; fails after 20 seconds.</summary>
@@ -62,7 +61,7 @@ Friend Module Harness
 
     ''' <summary>Waits until the form's log holds the line.</summary>
     Friend Sub WaitForLog(ByVal form As Form, ByVal line As String)
-        WaitFor(Function() Items(Find(Of ListBox)(form, "listBoxLog")).Contains(line), "the log line: " & line)
+        WaitFor(Function() Items(Find(Of ListBox)(form, "listBoxLog").Items).Contains(line), "the log line: " & line)
     End Sub
 End Module
 

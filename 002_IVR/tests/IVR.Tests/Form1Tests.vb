@@ -21,7 +21,7 @@ Public Class Form1Tests
         Assert.Equal("Voice Modem", Find(Of TextBox)(form, "textBoxLine1").Text)
         Assert.Equal("Office Phone", Find(Of TextBox)(form, "textBoxLine2").Text)
         Assert.Equal("", Find(Of TextBox)(form, "textBoxLine3").Text)
-        Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice")))
+        Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice").Items))
     End Sub
 
     ''' <summary>Opens line 1 and calls it; the far end has been answered and asked for the PIN.</summary>
@@ -85,7 +85,7 @@ Public Class Form1Tests
         holder.Start()
         Try
             Find(Of Button)(form, "buttonLine1Open").PerformClick()
-            WaitFor(Function() Items(Find(Of ListBox)(form, "listBoxLog")).Any(Function(l) l.StartsWith("TapiError event, line 'Voice Modem'. Can't listen on port " & port)), "the TapiError line")
+            WaitFor(Function() Items(Find(Of ListBox)(form, "listBoxLog").Items).Any(Function(l) l.StartsWith("TapiError event, line 'Voice Modem'. Can't listen on port " & port)), "the TapiError line")
             Assert.True(Find(Of Button)(form, "buttonLine1Open").Enabled)
         Finally
             holder.Stop()

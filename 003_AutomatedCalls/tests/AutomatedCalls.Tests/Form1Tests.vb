@@ -21,8 +21,8 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub StartListsTheConfiguredLinesAndVoices()
-        Assert.Equal({"Voice Modem", "Office Phone"}, Items(Find(Of ComboBox)(form, "comboBoxLine")))
-        Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice")))
+        Assert.Equal({"Voice Modem", "Office Phone"}, Items(Find(Of ComboBox)(form, "comboBoxLine").Items))
+        Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice").Items))
     End Sub
 
     ''' <summary>Dials with the David voice; the far end answers and hears the first prompts.</summary>
@@ -63,7 +63,7 @@ Public Class Form1Tests
             Assert.Equal("PLAY goodbye.wav 0.2", far.ReadLine())
             Assert.Equal("HANGUP", far.ReadLine())
         End Using
-        Assert.DoesNotContain("Message delivered to 5551234.", Items(Find(Of ListBox)(form, "listBoxLog")))
+        Assert.DoesNotContain("Message delivered to 5551234.", Items(Find(Of ListBox)(form, "listBoxLog").Items))
     End Sub
 
     <Fact>
