@@ -238,6 +238,7 @@ Public Class Form1
 
             objLine.RingsToAnswer = Convert.ToInt32(
                                     numericUpDownRings.Value)
+            objLine.SpeechVoice = CType(comboBoxVoice.SelectedItem, TapiVoice)
 
             ' Swaps which of this line's Open and Close buttons is enabled.
             UpdateFormControls()

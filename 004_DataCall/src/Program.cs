@@ -22,6 +22,7 @@ namespace DataCall
 				{
 					lineNames[lineIndex] = AddTapi.TapiApp.Lines[lineIndex].Name;
 				}
+				if (lineNames.Length == 0) throw new Exception("There are no lines to select.");
 				int selectedLineIndex = Select("Please select line:", lineNames);
 				AddTapi.TapiLine line = AddTapi.TapiApp.Lines[selectedLineIndex];
 

@@ -5,10 +5,11 @@ Public Class Form1Tests
     Implements IDisposable
 
     Private ReadOnly port As Integer = FreePort()
+    Private ReadOnly config As String
     Private ReadOnly form As Form
 
     Public Sub New()
-        WriteConfig("voice=Anna", "voice=David", "line=Voice Modem;" & port, "line=Office Phone;" & FreePort() & ";novoice")
+        config = WriteConfig("voice=Anna", "voice=David", "line=Voice Modem;" & port, "line=Office Phone;" & FreePort() & ";novoice")
         form = ShowMainForm(New Global.IVR.My.MyApplication(), "002_IVR")
     End Sub
 
@@ -24,12 +25,12 @@ Public Class Form1Tests
         Assert.Equal({"Anna", "David"}, Items(Find(Of ComboBox)(form, "comboBoxVoice").Items))
     End Sub
 
-    ''' <summary>Opens line 1 and calls it; the far end has been answered and asked for the PIN.</summary>
-    Private Function Answered() As FarEnd
-        Find(Of Button)(form, "buttonLine1Open").PerformClick()
-        Assert.True(Find(Of Button)(form, "buttonLine1Close").Enabled)
-        Dim far As FarEnd = FarEnd.Calling(port, "5551234")
-        WaitForLog(form, "Incoming call from 5551234 on line 'Voice Modem'.")
+    ''' <summary>Opens the row's line and calls its port; the far end has been answered and asked for the PIN.</summary>
+    Private Function Answered(ByVal row As Integer, ByVal linePort As Integer) As FarEnd
+        Find(Of Button)(form, "buttonLine" & row & "Open").PerformClick()
+        Assert.True(Find(Of Button)(form, "buttonLine" & row & "Close").Enabled)
+        Dim far As FarEnd = FarEnd.Calling(linePort, "5551234")
+        WaitForLog(form, "Incoming call from 5551234 on line '" & Find(Of TextBox)(form, "textBoxLine" & row).Text & "'.")
         Assert.Equal("RING", far.ReadLine())
         Assert.Equal("ANSWER", far.ReadLine())
         Assert.Equal("PLAY welcome.wav 0.2", far.ReadLine())
@@ -40,7 +41,7 @@ Public Class Form1Tests
     <Fact>
     Public Sub TheMenuAnswersThePinAndEachKey()
         Find(Of ComboBox)(form, "comboBoxVoice").SelectedIndex = 1
-        Using far As FarEnd = Answered()
+        Using far As FarEnd = Answered(1, port)
             far.Send("1234")
             WaitForLog(form, "Entered pin: 1234")
             far.ReadUntil("PLAY menu3.wav")
@@ -62,8 +63,22 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
+    Public Sub ALineAddedAfterTheVoiceWasChosenSpeaksWithIt()
+        Find(Of ComboBox)(form, "comboBoxVoice").SelectedIndex = 1
+        Dim addedPort As Integer = FreePort()
+        IO.File.AppendAllText(config, "line=New Modem;" & addedPort & vbLf)
+        WaitFor(Function() Find(Of TextBox)(form, "textBoxLine3").Text = "New Modem", "the added line")
+        Using far As FarEnd = Answered(3, addedPort)
+            far.Send("1234")
+            far.ReadUntil("PLAY menu3.wav")
+            far.Send("1")
+            Assert.Equal("SPEAK David: You have selected David voice.", far.ReadUntil("SPEAK"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AShortPinIsRefused()
-        Using far As FarEnd = Answered()
+        Using far As FarEnd = Answered(1, port)
             far.Send("12")
             Assert.Equal("PLAY nopin.wav 0.2", far.ReadLine())
             Assert.Equal("HANGUP", far.ReadLine())
@@ -72,7 +87,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub AHangUpDuringTheMenuIsLogged()
-        Using far As FarEnd = Answered()
+        Using far As FarEnd = Answered(1, port)
             far.Send("1234")
             far.ReadUntil("PLAY menu3.wav")
         End Using

@@ -11,10 +11,7 @@ namespace DataCall.Tests
 {
     public class ProgramTests
     {
-        /// <summary>
-        /// Starts DataCall.exe from its bin\Debug in a terminal (script's pseudo-terminal, which takes
-        /// the keys from our writes), as the README starts it; a far end at the exchange answers.
-        /// </summary>
+        /// <summary>A far end at the exchange answers the data call.</summary>
         [Fact]
         public void TheTerminalSessionCarriesBytesBothWaysUntilEsc()
         {
@@ -22,19 +19,9 @@ namespace DataCall.Tests
             exchange.Start();
             string config = Path.GetTempFileName();
             File.WriteAllText(config, "exchange=127.0.0.1:" + ((IPEndPoint)exchange.LocalEndpoint).Port + "\nline=Data Modem;7999\n");
-            var start = new ProcessStartInfo("script", "-qfec \"mono DataCall.exe\" /dev/null")
-            {
-                WorkingDirectory = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "bin", "Debug"),
-                UseShellExecute = false,
-                RedirectStandardInput = true,
-                RedirectStandardOutput = true,
-            };
-            start.EnvironmentVariables["TELEPHONY_CONFIG"] = config;
-            start.EnvironmentVariables["TERM"] = "xterm";
             var screen = new StringBuilder();
-            using (Process program = Process.Start(start))
+            using (Process program = Start(config, screen))
             {
-                new Thread(() => { int c; while ((c = program.StandardOutput.Read()) >= 0) lock (screen) screen.Append((char)c); }) { IsBackground = true }.Start();
                 Func<string, bool> shows = text => { lock (screen) return screen.ToString().Contains(text); };
                 try
                 {
@@ -68,6 +55,47 @@ namespace DataCall.Tests
                     File.Delete(config);
                 }
             }
+        }
+
+        [Fact]
+        public void WithNoLinesItSaysSoInsteadOfWaitingForAPick()
+        {
+            string config = Path.GetTempFileName();
+            var screen = new StringBuilder();
+            using (Process program = Start(config, screen))
+            {
+                try
+                {
+                    Until(() => { lock (screen) return screen.ToString().Contains("There are no lines to select."); });
+                    Type(program, "q");
+                    Assert.True(program.WaitForExit(20000));
+                }
+                finally
+                {
+                    if (!program.HasExited) program.Kill();
+                    File.Delete(config);
+                }
+            }
+        }
+
+        /// <summary>
+        /// Starts DataCall.exe from its bin\Debug in a terminal (script's pseudo-terminal, which takes
+        /// the keys from our writes), as the README starts it, and copies what it shows to screen.
+        /// </summary>
+        static Process Start(string config, StringBuilder screen)
+        {
+            var start = new ProcessStartInfo("script", "-qfec \"mono DataCall.exe\" /dev/null")
+            {
+                WorkingDirectory = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "src", "bin", "Debug"),
+                UseShellExecute = false,
+                RedirectStandardInput = true,
+                RedirectStandardOutput = true,
+            };
+            start.EnvironmentVariables["TELEPHONY_CONFIG"] = config;
+            start.EnvironmentVariables["TERM"] = "xterm";
+            Process program = Process.Start(start);
+            new Thread(() => { int c; while ((c = program.StandardOutput.Read()) >= 0) lock (screen) screen.Append((char)c); }) { IsBackground = true }.Start();
+            return program;
         }
 
         static void Type(Process program, string keys)
