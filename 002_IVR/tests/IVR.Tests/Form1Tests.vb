@@ -38,15 +38,20 @@ Public Class Form1Tests
         Return far
     End Function
 
+    ''' <summary>Enters the PIN, then presses 1: the voice chosen before the call (David) names itself.</summary>
+    Private Sub EnterPinAndHearTheChosenVoice(ByVal far As FarEnd)
+        far.Send("1234")
+        WaitForLog(form, "Entered pin: 1234")
+        far.ReadUntil("PLAY menu3.wav")
+        far.Send("1")
+        Assert.Equal("SPEAK David: You have selected David voice.", far.ReadUntil("SPEAK"))
+    End Sub
+
     <Fact>
     Public Sub TheMenuAnswersThePinAndEachKey()
         Find(Of ComboBox)(form, "comboBoxVoice").SelectedIndex = 1
         Using far As FarEnd = Answered(1, port)
-            far.Send("1234")
-            WaitForLog(form, "Entered pin: 1234")
-            far.ReadUntil("PLAY menu3.wav")
-            far.Send("1")
-            Assert.Equal("SPEAK David: You have selected David voice.", far.ReadUntil("SPEAK"))
+            EnterPinAndHearTheChosenVoice(far)
             far.ReadUntil("PLAY menu3.wav")
             far.Send("2")
             Assert.Equal("SPEAK David: Digits 1 2 3 4", far.ReadUntil("SPEAK"))
@@ -69,10 +74,7 @@ Public Class Form1Tests
         IO.File.AppendAllText(config, "line=New Modem;" & addedPort & vbLf)
         WaitFor(Function() Find(Of TextBox)(form, "textBoxLine3").Text = "New Modem", "the added line")
         Using far As FarEnd = Answered(3, addedPort)
-            far.Send("1234")
-            far.ReadUntil("PLAY menu3.wav")
-            far.Send("1")
-            Assert.Equal("SPEAK David: You have selected David voice.", far.ReadUntil("SPEAK"))
+            EnterPinAndHearTheChosenVoice(far)
         End Using
     End Sub
 
