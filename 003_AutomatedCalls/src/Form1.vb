@@ -172,13 +172,13 @@ Partial Public Class Form1
 			args.Call.CalledID, args.Line.Name)
 		' Other disconnect modes, such as a normal hang-up, are logged without a reason.
 		Select Case args.Call.DisconnectMode
-			Case TapiDisconnectMode.ECS_Busy
+			Case TapiDisconnectMode.Busy
 				message += ", the number was busy"
-			Case TapiDisconnectMode.ECS_Noanswer
+			Case TapiDisconnectMode.NoAnswer
 				message += ", there was no answer"
-			Case TapiDisconnectMode.ECS_NoDialTone
+			Case TapiDisconnectMode.NoDialtone
 				message += ", there was no dialtone"
-			Case TapiDisconnectMode.ECS_Error
+			Case TapiDisconnectMode.Error
 				message += ", an error occurred"
 		End Select
 		Me.AddToLog(message)

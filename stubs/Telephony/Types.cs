@@ -11,11 +11,7 @@ namespace Traysoft.AddTapi
 
     public enum TapiCallState { Unknown, Idle, Dialing, Offering, Connected, Disconnected }
 
-    public enum TapiDisconnectMode
-    {
-        Normal, Busy, NoAnswer, NoDialtone, Error,
-        ECS_Busy = Busy, ECS_Noanswer = NoAnswer, ECS_NoDialTone = NoDialtone, ECS_Error = Error
-    }
+    public enum TapiDisconnectMode { Normal, Busy, NoAnswer, NoDialtone, Error }
 
     public class TapiEventArgs : EventArgs
     {
