@@ -71,10 +71,9 @@ namespace DataCall
                 Console.WriteLine("Data connection has been established.");
                 Console.WriteLine("Starting terminal session. Press <Esc> to disconnected the call.\n");
 
-                IntPtr comm = tapiCall.GetCommHandle();
                 // The second argument gives the handle to SafeFileHandle, so closing it also
                 // closes the comm handle.
-                handle = new SafeFileHandle(comm, true);
+                handle = new SafeFileHandle(tapiCall.GetCommHandle(), true);
 
                 // The last argument opens the stream in asynchronous mode, which the BeginRead
                 // loop relies on.
@@ -183,8 +182,7 @@ namespace DataCall
                 char c = Console.ReadKey(true).KeyChar;
                 if (Char.IsDigit(c))
                 {
-                    string s = "" + c;
-                    value = int.Parse(s);
+                    value = int.Parse(c.ToString());
                     // Only a single keypress is read, so only entries 1 to 9 can be picked. A '0'
                     // or an out-of-range digit resets value to 0, and the loop keeps waiting.
                     if (value < 1 | value > selection.Length) value = 0;
